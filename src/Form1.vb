@@ -142,6 +142,10 @@ Public Class Form1
     End Sub
 
     Private Sub CodeTanks()
+        ' A lookup that fails must leave no coordinates from the tank before, so SaveData skips it.
+        data2 = Nothing
+        lat = Nothing
+        lng = Nothing
         Try
             Dim gaddrurl As WebRequest = WebRequest.Create(gaddr)
             Dim gcord As HttpWebResponse = gaddrurl.GetResponse
