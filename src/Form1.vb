@@ -75,6 +75,8 @@ Public Class Form1
             Dim scmd As String = Nothing
             Dim ccmd As String = Nothing
             con.ConnectionString = "Provider=IBMDA400;Data Source=" & My.Settings.System & ";Default Collection=" & My.Settings.Datalib
+            ' Only the tanks that this click reads go to SaveData; those still uncoded are read again.
+            Data.Tables("tanks").Clear()
             If TextBoxRoute.Text = Nothing Then
                 ccmd = "SELECT count(*) FROM u7cstnk where ctlat = 0 and ctlong = 0 and ctcno <> 19"
                 scmd = "SELECT CTCNO, CTSEQ, CTTAD1, CTTAD2, CTCITY, CTST, CTTZP1 FROM u7cstnk where ctlat = 0 and ctcno <> 19 and ctlong = 0"
@@ -112,8 +114,9 @@ Public Class Form1
 
                 While dr.Read
 
-                    ' The format is base URL, then address1+address2,+city,+state,+zip.
-                    gaddr = String.Format("{0}{1}", saddr2, String.Format("{0}+{1},+{2},+{3},+{4}", CType(dr("CTTAD1"), Object), CType(dr("CTTAD2"), Object), CType(dr("CTCITY"), Object), CType(dr("CTST"), Object), CType(dr("CTTZP1"), Object)))
+                    ' The format is base URL, then address1+address2,+city,+state,+zip, each field
+                    ' URL-encoded so that a "#", "&" or "+" in it stays part of the address.
+                    gaddr = String.Format("{0}{1}", saddr2, String.Format("{0}+{1},+{2},+{3},+{4}", WebUtility.UrlEncode(dr("CTTAD1").ToString), WebUtility.UrlEncode(dr("CTTAD2").ToString), WebUtility.UrlEncode(dr("CTCITY").ToString), WebUtility.UrlEncode(dr("CTST").ToString), WebUtility.UrlEncode(dr("CTTZP1").ToString)))
 
                     ' CodeTanks sets the lat and lng fields that are read just below.
                     CodeTanks()
@@ -146,9 +149,10 @@ Public Class Form1
         data2 = Nothing
         lat = Nothing
         lng = Nothing
+        Dim gcord As HttpWebResponse = Nothing
         Try
             Dim gaddrurl As WebRequest = WebRequest.Create(gaddr)
-            Dim gcord As HttpWebResponse = gaddrurl.GetResponse
+            gcord = gaddrurl.GetResponse
 
             If gcord.StatusCode = HttpStatusCode.OK Then
                 Dim buffer As Byte()
@@ -216,6 +220,8 @@ Public Class Form1
             End If
         Catch ex As Exception
 
+        Finally
+            If gcord IsNot Nothing Then gcord.Close()
         End Try
     End Sub
 
@@ -271,8 +277,9 @@ Public Class Form1
                 cmd.Dispose()
 
             Next
-            ' This is reached only when every update finished without an exception.
-            success = True
+            ' This is reached only when every update finished without an exception. With no tank
+            ' coded there is no success to show.
+            success = code > 0
         Catch ex As Exception
             success = False
             MsgBox(ex.ToString)

@@ -19,12 +19,13 @@ Public Class CodeTests
         Library.Open()
         Execute(File.ReadAllText("U7CSTNK.sql"))
         Execute("INSERT INTO U7CSTNK (CTCNO, CTSEQ, CTTAD1, CTTAD2, CTCITY, CTST, CTTZP1, CTROUT, CTLAT, CTLONG) VALUES " &
-                "(100, 1, '12 Main St', 'Unit 4', 'Springfield', 'NJ', '07081', 'R01', 0, 0), " &
+                "(100, 1, '12 Main St', '#4', 'Springfield', 'NJ', '07081', 'R01', 0, 0), " &
                 "(101, 1, '1 Nowhere Rd', '', 'Lost', 'NJ', '00000', 'R01', 0, 0), " &
                 "(102, 2, '7 Oak Ave', '', 'Summit', 'NJ', '07901', 'R01', 0, 0), " &
                 "(19, 1, '12 Main St', 'Unit 4', 'Springfield', 'NJ', '07081', 'R01', 0, 0), " &
                 "(103, 1, '7 Oak Ave', '', 'Summit', 'NJ', '07901', 'R01', 1.5, 2.5), " &
-                "(104, 1, '7 Oak Ave', '', 'Summit', 'NJ', '07901', 'R02', 0, 0)")
+                "(104, 1, '7 Oak Ave', '', 'Summit', 'NJ', '07901', 'R02', 0, 0), " &
+                "(106, 1, '1 Nowhere Rd', '', 'Lost', 'NJ', '00000', 'R03', 0, 0)")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -49,10 +50,10 @@ Public Class CodeTests
     End Function
 
     ''' <summary>
-    ''' Opens Form1 on the library with the route typed in, clicks Code and closes each message box
-    ''' that shows, returning their captions.
+    ''' Opens Form1 on the library with the route typed in, clicks Code, then runs each SQL given and
+    ''' clicks Code again, closing each message box that shows and returning their captions.
     ''' </summary>
-    Private Function ClickCode(ByVal route As String) As List(Of String)
+    Private Function ClickCode(ByVal route As String, ByVal ParamArray betweenClicks As String()) As List(Of String)
         Dim captions As New List(Of String)
         Using form As New Form1(), timer As New Timer() With {.Interval = 100}
             form.Show()
@@ -67,6 +68,10 @@ Public Class CodeTests
                                    End Sub
             timer.Start()
             CType(form.Controls("ButtonCode"), Button).PerformClick()
+            For Each sql As String In betweenClicks
+                Execute(sql)
+                CType(form.Controls("ButtonCode"), Button).PerformClick()
+            Next
         End Using
         Return captions
     End Function
@@ -74,7 +79,7 @@ Public Class CodeTests
     <Fact>
     Public Sub CodeWritesTheCoordinatesOfTheRoutesUncodedTanks()
         Dim addresses As String = Path.Combine(SystemFolder, "addresses.txt")
-        File.WriteAllLines(addresses, {"12 Main St Unit 4, Springfield, NJ, 07081" & vbTab & "40.7123" & vbTab & "-74.3254",
+        File.WriteAllLines(addresses, {"12 Main St #4, Springfield, NJ, 07081" & vbTab & "40.7123" & vbTab & "-74.3254",
                                        "7 Oak Ave, Summit, NJ, 07901" & vbTab & "40.7157" & vbTab & "-74.3646"})
         Dim free As New TcpListener(IPAddress.Loopback, 0)
         free.Start()
@@ -86,8 +91,13 @@ Public Class CodeTests
             geocoder.StandardOutput.ReadLine()
             Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & port)
 
-            Assert.Equal({"Tanks Coded"}, ClickCode("r01"))
-            Assert.Equal("19/1: 0, 0; 100/1: 40.7123, -74.3254; 101/1: 0, 0; 102/2: 40.7157, -74.3646; 103/1: 1.5, 2.5; 104/1: 0, 0", Coordinates())
+            ' The second click codes a tank added since the first, while tank 101 stays uncoded.
+            Assert.Equal({"Tanks Coded", "Tanks Coded"}, ClickCode("r01", "INSERT INTO U7CSTNK (CTCNO, CTSEQ, CTTAD1, CTTAD2, CTCITY, CTST, CTTZP1, CTROUT, CTLAT, CTLONG) " &
+                                                                          "VALUES (105, 1, '7 Oak Ave', '', 'Summit', 'NJ', '07901', 'R01', 0, 0)"))
+            Assert.Equal("19/1: 0, 0; 100/1: 40.7123, -74.3254; 101/1: 0, 0; 102/2: 40.7157, -74.3646; 103/1: 1.5, 2.5; 104/1: 0, 0; " &
+                         "105/1: 40.7157, -74.3646; 106/1: 0, 0", Coordinates())
+            ' A route whose tanks all fail the lookup has no tank coded, so no success shows.
+            Assert.Empty(ClickCode("r03"))
         Finally
             geocoder.Kill()
         End Try
