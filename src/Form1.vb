@@ -126,8 +126,8 @@ Public Class Form1
                     ' finds the designer's "Tanks" table. Its primary key is acct plus seq, so a
                     ' repeated pair makes Rows.Add throw, and the Catch below ends the loop.
                     InstRow = Data.Tables("tanks").NewRow
-                    InstRow("acct") = CType(dr("CTCNO"), Object)
-                    InstRow("seq") = CType(dr("CTSEQ"), Object)
+                    InstRow("acct") = dr("CTCNO")
+                    InstRow("seq") = dr("CTSEQ")
                     InstRow("lat") = lat
                     InstRow("long") = lng
                     Data.Tables("tanks").Rows.Add(InstRow)
